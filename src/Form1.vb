@@ -33,13 +33,13 @@ Public Class Form1
         AppTitle = "示例门户"
         MyUrl = "https://www.portal.example"
         fVertion = System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).ProductVersion
-        InstallPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\eldaren\"
+        InstallPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & Path.DirectorySeparatorChar & "eldaren" & Path.DirectorySeparatorChar
         AppName = Path.GetFileName(Application.ExecutablePath)
-        RunPath = My.Application.Info.DirectoryPath & "\"
-        AppPathNameSource = My.Application.Info.DirectoryPath & "\" & AppName
+        RunPath = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar
+        AppPathNameSource = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar & AppName
         AppPathNameTarget = InstallPath & "eldaren.exe"
         DesktopPath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-        DesktopFileLnk = DesktopPath & "\" & AppTitle & ".lnk"
+        DesktopFileLnk = DesktopPath & Path.DirectorySeparatorChar & AppTitle & ".lnk"
         webView2_Core = "Microsoft.Web.WebView2.Core"
         webView2_WinForms = "Microsoft.Web.WebView2.WinForms"
         webView2_WebView2Loader = "WebView2Loader"
@@ -105,6 +105,7 @@ Public Class Form1
 
 
         Me.WebView21.CoreWebView2.Settings.IsStatusBarEnabled = False
+        AddHandler Me.WebView21.CoreWebView2.NewWindowRequested, AddressOf CoreWebView2_NewWindowRequested
     End Sub
 
     Function CreateDesktopShortcut() As Task(Of Object)
@@ -134,7 +135,7 @@ Public Class Form1
         Dim b As Boolean = LoadResourcesToFile(My.Resources.Microsoft_Web_WebView2_WinForms, InstallPath & webView2_WinForms & ".dll")
         Dim c As Boolean = LoadResourcesToFile(My.Resources.WebView2Loader, InstallPath & webView2_WebView2Loader & ".dll")
 
-        ' RunPath and InstallPath both end in a backslash, so they match only when this process is
+        ' RunPath and InstallPath both end in the platform's separator, so they match only when this process is
         ' already the installed copy. That copy skips the copy-and-relaunch step.
         If Equals(RunPath, InstallPath) Then
 
