@@ -2,8 +2,6 @@
 ' the first Source it is given creates its CoreWebView2, whose user data folder is the exe's
 ' path plus .WebView2, and raises CoreWebView2InitializationCompleted; it keeps the address.
 Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 Imports Microsoft.Web.WebView2.Core
 
 Namespace Global.Microsoft.Web.WebView2.WinForms
