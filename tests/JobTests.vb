@@ -14,7 +14,7 @@ Public Class JobTests
             For Each dll In {"Microsoft.Web.WebView2.Core.dll", "Microsoft.Web.WebView2.WinForms.dll", "WebView2Loader.dll"}
                 Assert.True(IO.File.Exists(Path.Combine(folder, dll)), dll)
             Next
-            Session.WaitFor("the window", Function() Session.Windows().Contains(Session.Title))
+            Session.WaitForWindow()
             ' The window goes with the process that runs the installed copy.
             Dim copy = Assert.Single(s.Running(s.Installed))
             copy.Kill()
@@ -32,7 +32,7 @@ Public Class JobTests
     Public Sub OpensTheTitledWindowWithNoMessageWhenTheRuntimeIsThere()
         Using s As New Session(withRuntime:=True)
             s.Start()
-            Session.WaitFor("the window", Function() Session.Windows().Contains(Session.Title))
+            Session.WaitForWindow()
             Assert.Equal("示例门户1.0.0", Session.Title)
             Assert.DoesNotContain("calnemex", Session.Windows())
         End Using
@@ -43,7 +43,7 @@ Public Class JobTests
         Using s As New Session(withRuntime:=True)
             Dim link = Path.Combine(s.Home, "Desktop", "示例门户.lnk")
             s.Start()
-            Session.WaitFor("the window", Function() Session.Windows().Contains(Session.Title))
+            Session.WaitForWindow()
             Assert.Contains(s.Installed, IO.File.ReadAllText(link))
 
             Assert.Single(s.Running(s.Installed)).Kill()
@@ -62,7 +62,7 @@ Public Class JobTests
             Assert.DoesNotContain(Session.Title, Session.Windows())
             Assert.False(Directory.Exists(s.Runtime))
             Session.Run("xdotool", "key Return")
-            Session.WaitFor("the window", Function() Session.Windows().Contains(Session.Title))
+            Session.WaitForWindow()
             Assert.NotEmpty(Directory.GetDirectories(s.Runtime))
         End Using
     End Sub
@@ -74,7 +74,7 @@ Public Class JobTests
             Directory.CreateDirectory(Path.GetDirectoryName(cookies))
             IO.File.WriteAllText(cookies, "session=1")
             s.Start()
-            Session.WaitFor("the window", Function() Session.Windows().Contains(Session.Title))
+            Session.WaitForWindow()
             Assert.True(IO.File.Exists(cookies))
             Session.Run("wmctrl", "-c " & Session.Title)
             Session.WaitFor("the cookie store to go", Function() Not IO.File.Exists(cookies))

@@ -43,6 +43,10 @@ Public NotInheritable Class Session
         Loop
     End Sub
 
+    Public Shared Sub WaitForWindow()
+        WaitFor("the window", Function() Windows().Contains(Title))
+    End Sub
+
     ' The processes whose command line names a file under this HOME, such as the installed copy.
     Public Function Running(Optional file As String = Nothing) As Process()
         Dim found As New List(Of Process)
