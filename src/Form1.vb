@@ -167,9 +167,9 @@ Public Class Form1
     End Function
 
     Public Function LoadResourcesToFile(ResourcesName As Byte(), FilePathAndName As String) As Boolean
-        ' An existing file is never overwritten, so files already in InstallPath stay as they are
-        ' even if the embedded resource changes.
-        If File.Exists(FilePathAndName) Then
+        ' An existing file is rewritten only when it differs from the embedded resource, so a newer
+        ' build brings its own WebView2 files along with it.
+        If File.Exists(FilePathAndName) AndAlso File.ReadAllBytes(FilePathAndName).SequenceEqual(ResourcesName) Then
             '文件已存在
 
         Else

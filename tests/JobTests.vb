@@ -20,11 +20,13 @@ Public Class JobTests
             copy.Kill()
             Session.WaitFor("the window to go", Function() Not Session.Windows().Contains(Session.Title))
 
+            ' An older build left its own WebView2 files, which the update replaces.
             IO.File.WriteAllText(s.Installed, "an older build")
-            IO.File.WriteAllText(Path.Combine(folder, "WebView2Loader.dll"), "kept")
+            IO.File.WriteAllText(Path.Combine(folder, "Microsoft.Web.WebView2.Core.dll"), "an older build")
             Assert.True(s.Start().WaitForExit(60000))
             Assert.True(SameBytes(Session.Built, s.Installed))
-            Assert.Equal("kept", IO.File.ReadAllText(Path.Combine(folder, "WebView2Loader.dll")))
+            Assert.True(SameBytes(Path.Combine(Path.GetDirectoryName(Session.Built), "Microsoft.Web.WebView2.Core.dll"), Path.Combine(folder, "Microsoft.Web.WebView2.Core.dll")))
+            Session.WaitForWindow()
         End Using
     End Sub
 
