@@ -94,6 +94,8 @@ Public Class Form1
 
 
     Private Sub WebView21_CoreWebView2InitializationCompleted(sender As Object, e As CoreWebView2InitializationCompletedEventArgs) Handles WebView21.CoreWebView2InitializationCompleted
+        ' When no runtime could be started there is no CoreWebView2 to set up.
+        If Not e.IsSuccess Then Exit Sub
         Dim aaaa = New Point
         Me.WebView21.CoreWebView2.Settings.AreDefaultContextMenusEnabled = False
 
@@ -191,8 +193,8 @@ Public Class Form1
 
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         ' Cookies are cleared so each run starts with no saved session, and the screensaver
-        ' setting changed at startup is restored.
-        WebView21.CoreWebView2.CookieManager.DeleteAllCookies()
+        ' setting changed at startup is restored. A browser that never started has no cookies.
+        WebView21.CoreWebView2?.CookieManager.DeleteAllCookies()
         Call PowerSaveOn()
     End Sub
 

@@ -81,5 +81,17 @@ Public Class JobTests
             Session.Run("wmctrl", "-c " & Session.Title)
             Session.WaitFor("the cookie store to go", Function() Not IO.File.Exists(cookies))
         End Using
+        ' When the setup cannot install the runtime the browser never starts; closing then still
+        ' reaches the screensaver call, which fails here as a Windows call.
+        Using s As New Session(withRuntime:=False)
+            Directory.CreateDirectory(Path.Combine(s.Home, ".local/share"))
+            IO.File.WriteAllText(Path.Combine(s.Home, ".local/share/Microsoft"), "in the setup's way")
+            s.Start()
+            Session.WaitFor("the message box", Function() Session.Windows().Contains("calnemex"))
+            Session.Run("xdotool", "key Return")
+            Session.WaitForWindow()
+            Session.Run("wmctrl", "-c " & Session.Title)
+            Session.WaitFor("PowerSaveOn to be called", Function() s.Errors.ToString().Contains("PowerSaveOn"))
+        End Using
     End Sub
 End Class

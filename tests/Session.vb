@@ -17,10 +17,19 @@ Public NotInheritable Class Session
         If withRuntime Then Directory.CreateDirectory(Path.Combine(Runtime, "1.0.0.0"))
     End Sub
 
+    ' What the started program and the copy it starts write to standard error.
+    Public ReadOnly Errors As New Text.StringBuilder
+
     Public Function Start() As Process
-        Dim info As New ProcessStartInfo("mono", """" & Built & """") With {.UseShellExecute = False}
+        Dim info As New ProcessStartInfo("mono", """" & Built & """") With {.UseShellExecute = False, .RedirectStandardError = True}
         info.EnvironmentVariables("HOME") = Home
         started.Add(Process.Start(info))
+        AddHandler started.Last().ErrorDataReceived, Sub(sender, e)
+                                                         SyncLock Errors
+                                                             Errors.AppendLine(e.Data)
+                                                         End SyncLock
+                                                     End Sub
+        started.Last().BeginErrorReadLine()
         Return started.Last()
     End Function
 

@@ -56,5 +56,6 @@ Namespace Global.Microsoft.Web.WebView2.Core
 
     Public Class CoreWebView2InitializationCompletedEventArgs
         Inherits EventArgs
+        Public Property IsSuccess As Boolean
     End Class
 End Namespace

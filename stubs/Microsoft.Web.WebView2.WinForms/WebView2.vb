@@ -1,6 +1,7 @@
 ' Stand-in for the WebView2 runtime's Microsoft.Web.WebView2.WinForms control. It draws no page:
 ' the first Source it is given creates its CoreWebView2, whose user data folder is the exe's
 ' path plus .WebView2, and raises CoreWebView2InitializationCompleted; it keeps the address.
+' With no runtime installed, CoreWebView2 stays Nothing and the event reports no success.
 Imports System.ComponentModel
 Imports Microsoft.Web.WebView2.Core
 
@@ -25,8 +26,12 @@ Namespace Global.Microsoft.Web.WebView2.WinForms
             Set(value As Uri)
                 address = value
                 If _CoreWebView2 Is Nothing Then
-                    _CoreWebView2 = New CoreWebView2(Application.ExecutablePath & ".WebView2")
-                    RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs())
+                    Try
+                        CoreWebView2Environment.GetAvailableBrowserVersionString(Nothing)
+                        _CoreWebView2 = New CoreWebView2(Application.ExecutablePath & ".WebView2")
+                    Catch ex As FileNotFoundException
+                    End Try
+                    RaiseEvent CoreWebView2InitializationCompleted(Me, New CoreWebView2InitializationCompletedEventArgs With {.IsSuccess = _CoreWebView2 IsNot Nothing})
                 End If
             End Set
         End Property
