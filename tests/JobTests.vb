@@ -22,10 +22,11 @@ Public Class JobTests
 
             ' An older build left its own WebView2 files, which the update replaces.
             IO.File.WriteAllText(s.Installed, "an older build")
-            IO.File.WriteAllText(Path.Combine(folder, "Microsoft.Web.WebView2.Core.dll"), "an older build")
+            Dim core = Path.Combine(folder, "Microsoft.Web.WebView2.Core.dll")
+            IO.File.WriteAllText(core, "an older build")
             Assert.True(s.Start().WaitForExit(60000))
             Assert.True(SameBytes(Session.Built, s.Installed))
-            Assert.True(SameBytes(Path.Combine(Path.GetDirectoryName(Session.Built), "Microsoft.Web.WebView2.Core.dll"), Path.Combine(folder, "Microsoft.Web.WebView2.Core.dll")))
+            Assert.True(SameBytes(Path.Combine(Path.GetDirectoryName(Session.Built), "Microsoft.Web.WebView2.Core.dll"), core))
             Session.WaitForWindow()
         End Using
     End Sub

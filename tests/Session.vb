@@ -23,14 +23,15 @@ Public NotInheritable Class Session
     Public Function Start() As Process
         Dim info As New ProcessStartInfo("mono", """" & Built & """") With {.UseShellExecute = False, .RedirectStandardError = True}
         info.EnvironmentVariables("HOME") = Home
-        started.Add(Process.Start(info))
-        AddHandler started.Last().ErrorDataReceived, Sub(sender, e)
-                                                         SyncLock Errors
-                                                             Errors.AppendLine(e.Data)
-                                                         End SyncLock
-                                                     End Sub
-        started.Last().BeginErrorReadLine()
-        Return started.Last()
+        Dim program = Process.Start(info)
+        started.Add(program)
+        AddHandler program.ErrorDataReceived, Sub(sender, e)
+                                                  SyncLock Errors
+                                                      Errors.AppendLine(e.Data)
+                                                  End SyncLock
+                                              End Sub
+        program.BeginErrorReadLine()
+        Return program
     End Function
 
     Public Shared Function Windows() As String
