@@ -17,7 +17,7 @@ Public Class Form1
     Dim MyShell = New IWshRuntimeLibrary.WshShell
     Dim AppTitle As String
     Dim MyUrl As String
-    Dim fVertion As String
+    Dim AppVersion As String
     Dim InstallPath As String
     Dim AppName As String
     Dim RunPath As String
@@ -32,7 +32,7 @@ Public Class Form1
     Public Sub New()
         AppTitle = "示例门户"
         MyUrl = "https://www.portal.example"
-        fVertion = System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).ProductVersion
+        AppVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).ProductVersion
         InstallPath = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & Path.DirectorySeparatorChar & "eldaren" & Path.DirectorySeparatorChar
         AppName = Path.GetFileName(Application.ExecutablePath)
         RunPath = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar
@@ -61,7 +61,7 @@ Public Class Form1
     End Sub
 
     Public Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Text = AppTitle & fVertion
+        Text = AppTitle & AppVersion
         InitWebLoad()
     End Sub
     Function checkruntime()
@@ -72,11 +72,11 @@ Public Class Form1
         Catch ex As Exception
             MsgBox("检测到您的系统缺少必要的运行环境，点击确定后开始自动安装")
             LoadResourcesToFile(My.Resources.MicrosoftEdgeWebview2Setup, InstallPath & "MicrosoftEdgeWebview2Setup.exe")
-            Dim process1 As New ProcessStartInfo()
-            process1.FileName = InstallPath & "MicrosoftEdgeWebview2Setup.exe"
-            Dim d = Process.Start(process1)
-            d.WaitForInputIdle()
-            d.WaitForExit()
+            Dim setupInfo As New ProcessStartInfo()
+            setupInfo.FileName = InstallPath & "MicrosoftEdgeWebview2Setup.exe"
+            Dim setup = Process.Start(setupInfo)
+            setup.WaitForInputIdle()
+            setup.WaitForExit()
         End Try
     End Function
     Function InitWebLoad()
@@ -96,14 +96,14 @@ Public Class Form1
     Private Sub WebView21_CoreWebView2InitializationCompleted(sender As Object, e As CoreWebView2InitializationCompletedEventArgs) Handles WebView21.CoreWebView2InitializationCompleted
         ' When no runtime could be started there is no CoreWebView2 to set up.
         If Not e.IsSuccess Then Exit Sub
-        Dim aaaa = New Point
+        Dim dialogMargin = New Point
         Me.WebView21.CoreWebView2.Settings.AreDefaultContextMenusEnabled = False
 
         ' The margin is half the working area; a 1920×1040 area gives 960,520.
-        aaaa.X = My.Computer.Screen.WorkingArea.Width / 2
-        aaaa.Y = My.Computer.Screen.WorkingArea.Height / 2
+        dialogMargin.X = My.Computer.Screen.WorkingArea.Width / 2
+        dialogMargin.Y = My.Computer.Screen.WorkingArea.Height / 2
 
-        Me.WebView21.CoreWebView2.DefaultDownloadDialogMargin = aaaa
+        Me.WebView21.CoreWebView2.DefaultDownloadDialogMargin = dialogMargin
 
 
         Me.WebView21.CoreWebView2.Settings.IsStatusBarEnabled = False
@@ -146,17 +146,17 @@ Public Class Form1
 
             Dim fileTime As DateTime = File.GetLastWriteTime(AppPathNameTarget)
             Dim fileTime2 As DateTime = File.GetLastWriteTime(AppPathNameSource)
-            Dim fileMD5 = MD5(AppPathNameTarget)
-            Dim fileMD5_ = MD5(AppPathNameSource)
+            Dim targetMD5 = MD5(AppPathNameTarget)
+            Dim sourceMD5 = MD5(AppPathNameSource)
 
 
-            If Equals(fileMD5, fileMD5_) Then
+            If Equals(targetMD5, sourceMD5) Then
             Else
 
                 FileCopy(AppPathNameSource, AppPathNameTarget)
                 Do
                     CreateDesktopShortcut()
-                Loop Until MD5(AppPathNameTarget) = fileMD5_
+                Loop Until MD5(AppPathNameTarget) = sourceMD5
             End If
             ' The installed copy takes over, and Environment.Exit ends this process at once,
             ' before the form exists.
@@ -204,13 +204,13 @@ Public Class Form1
         Dim FileByte(FileStr.Length - 1) As Byte
         FileStr.Read(FileByte, 0, FileStr.Length)
         FileStr.Close()
-        Dim B As Byte() = CType(CryptoConfig.CreateFromName("MD5"), HashAlgorithm).ComputeHash(FileByte)
+        Dim Hash As Byte() = CType(CryptoConfig.CreateFromName("MD5"), HashAlgorithm).ComputeHash(FileByte)
         Dim I As Integer
         Dim sMD5 As String = ""
-        For I = 0 To B.Length - 1
+        For I = 0 To Hash.Length - 1
             ' Hex drops leading zeros, so &H05 gives "5" and the result can be under 32
             ' characters. It is only compared with other results of this function.
-            sMD5 = sMD5 + Hex(B(I)).ToLower
+            sMD5 = sMD5 + Hex(Hash(I)).ToLower
         Next
         Return sMD5
     End Function
