@@ -28,7 +28,6 @@ Public Class Form1
     Dim webView2_Core As String
     Dim webView2_WinForms As String
     Dim webView2_WebView2Loader As String
-    Dim sssss = 0
     Public Sub New()
         AppTitle = "示例门户"
         MyUrl = "https://www.portal.example"
@@ -68,7 +67,7 @@ Public Class Form1
         Try
             ' This throws when no WebView2 runtime is installed. The catch runs the setup and
             ' waits for it to exit so the control created later can find the runtime.
-            Dim retimeversion = "runtime版本号" & CoreWebView2Environment.GetAvailableBrowserVersionString(Nothing)
+            CoreWebView2Environment.GetAvailableBrowserVersionString(Nothing)
         Catch ex As Exception
             MsgBox("检测到您的系统缺少必要的运行环境，点击确定后开始自动安装")
             LoadResourcesToFile(My.Resources.MicrosoftEdgeWebview2Setup, InstallPath & "MicrosoftEdgeWebview2Setup.exe")
@@ -117,7 +116,7 @@ Public Class Form1
             .WorkingDirectory = InstallPath
             .WindowStyle = 1
             .Description = AppTitle
-            .IconLocation = AppPathNameTarget & "," & CStr(iconIndex)
+            .IconLocation = AppPathNameTarget & "," & iconIndex
             .TargetPath = AppPathNameTarget
             .Save()
         End With
@@ -133,9 +132,9 @@ Public Class Form1
             FileCopy(AppPathNameSource, AppPathNameTarget)
 
         End If
-        Dim a As Boolean = LoadResourcesToFile(My.Resources.Microsoft_Web_WebView2_Core, InstallPath & webView2_Core & ".dll")
-        Dim b As Boolean = LoadResourcesToFile(My.Resources.Microsoft_Web_WebView2_WinForms, InstallPath & webView2_WinForms & ".dll")
-        Dim c As Boolean = LoadResourcesToFile(My.Resources.WebView2Loader, InstallPath & webView2_WebView2Loader & ".dll")
+        LoadResourcesToFile(My.Resources.Microsoft_Web_WebView2_Core, InstallPath & webView2_Core & ".dll")
+        LoadResourcesToFile(My.Resources.Microsoft_Web_WebView2_WinForms, InstallPath & webView2_WinForms & ".dll")
+        LoadResourcesToFile(My.Resources.WebView2Loader, InstallPath & webView2_WebView2Loader & ".dll")
 
         ' RunPath and InstallPath both end in the platform's separator, so they match only when this process is
         ' already the installed copy. That copy skips the copy-and-relaunch step.
@@ -144,8 +143,6 @@ Public Class Form1
             'do nothing
         Else
 
-            Dim fileTime As DateTime = File.GetLastWriteTime(AppPathNameTarget)
-            Dim fileTime2 As DateTime = File.GetLastWriteTime(AppPathNameSource)
             Dim targetMD5 = MD5(AppPathNameTarget)
             Dim sourceMD5 = MD5(AppPathNameSource)
 
@@ -160,7 +157,7 @@ Public Class Form1
             End If
             ' The installed copy takes over, and Environment.Exit ends this process at once,
             ' before the form exists.
-            Dim appProcess As Process = Process.Start(AppPathNameTarget)
+            Process.Start(AppPathNameTarget)
             Environment.Exit(0)
             Application.ExitThread()
             Application.Exit
